@@ -19,6 +19,15 @@ Public Class CFluid
         End Get
     End Property
 
+    ''' <summary>
+    ''' A copy to edit, sharing nothing with this fluid.
+    ''' </summary>
+    Public Function Clone() As CFluid
+        Dim Copy As New CFluid
+        Copy.ParseData(BuildData())
+        Return Copy
+    End Function
+
     Public Sub AddMixtureItem()
         ReDim Preserve CPMixture(CPNumFluidsInMixture)
         CPMixture(CPMixture.Length - 1) = New CCPMixture

@@ -238,7 +238,7 @@ Public Class SelectFluidsForm
         End If
 
         ' Make a copy of incoming 'Project Fluids' array
-        TempExcelFluids = ExcelFluids
+        TempExcelFluids = If(ExcelFluids Is Nothing, Nothing, Array.ConvertAll(ExcelFluids, Function(Fluid) Fluid.Clone()))
 
         ' Check to see if any project fluids exist 
         If Not ExcelFluids Is Nothing Then
