@@ -913,7 +913,9 @@ Public Module CPWCOMP
             Return TwoPhase(Quality)(Code)
         End If
         Dim State As Double() = SelectState(Index, LDB)
-        If State Is Nothing OrElse Code < 0 OrElse Code > 31 Then Return NotApplicable
+        ' The phase is always a code (callers round it to an Integer): -1 before any state.
+        If State Is Nothing Then Return If(Code = propertyEnum.propertyPhase, -1, NotApplicable)
+        If Code < 0 OrElse Code > 31 Then Return NotApplicable
         Return State(Code)
     End Function
 
