@@ -111,7 +111,7 @@ Public Class StartTests
                     Data.Range("F4").Value = String.Join(vbTab, "Water", "0", "1", "Water", "H2O", "1", "1")
                     Data.Range("F5").Value = String.Join(vbTab, "Fuel", "1", "2", "Nitrogen", "N2", "2", "0.25", "Methane", "CH4", "3", "0.75")
                     Data.Range("G2").Value = "Unit System: 1"
-                    Data.Range("G3").Value = "Preferred Units: psia,lbm/ft3,ft3/lbm,Btu/lbm,Btu/lbm-R,lbm/sec-ft,Btu/hr-ft-R,K"
+                    Data.Range("G3").Value = "Preferred Units: psia,lbm/ft3,ft3/lbm,Btu/lbm,Btu/lbm-R,lbm/sec-ft,Btu/hr-ft-R,K,ft/sec,centistokes,dynes/cm,1/K"
                     Data.Range("G4").Value = "Atmospheric Pressure: 14.5,psia"
                     App.Workbooks.Open(Wb)
 

@@ -10,6 +10,25 @@ Namespace Microsoft.Office.Interop.Excel
         xlWorksheet = -4167
     End Enum
 
+    ''' <summary>
+    ''' What Excel's collections share: For Each and Count.
+    ''' </summary>
+    Public MustInherit Class ItemList(Of T)
+        Implements IEnumerable
+
+        Protected ReadOnly Items As New List(Of T)
+
+        Public ReadOnly Property Count As Integer
+            Get
+                Return Items.Count
+            End Get
+        End Property
+
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return Items.GetEnumerator()
+        End Function
+    End Class
+
     Public Class Application
         Public ReadOnly Workbooks As Workbooks
         Public ReadOnly AddIns As AddIns
@@ -56,10 +75,9 @@ Namespace Microsoft.Office.Interop.Excel
     End Class
 
     Public Class Workbooks
-        Implements IEnumerable
+        Inherits ItemList(Of Workbook)
 
         Private ReadOnly App As Application
-        Private ReadOnly Items As New List(Of Workbook)
 
         Friend Sub New(ByVal App As Application)
             Me.App = App
@@ -88,10 +106,6 @@ Namespace Microsoft.Office.Interop.Excel
             Wb.ActiveSheet.Activate()
             Return Wb
         End Function
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Items.GetEnumerator()
-        End Function
     End Class
 
     Public Class Workbook
@@ -107,10 +121,9 @@ Namespace Microsoft.Office.Interop.Excel
     End Class
 
     Public Class Sheets
-        Implements IEnumerable
+        Inherits ItemList(Of Worksheet)
 
         Private ReadOnly Wb As Workbook
-        Private ReadOnly Items As New List(Of Worksheet)
 
         Friend Sub New(ByVal Wb As Workbook)
             Me.Wb = Wb
@@ -123,21 +136,6 @@ Namespace Microsoft.Office.Interop.Excel
             Return Sheet
         End Function
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return Items.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal Name As String) As Worksheet
-            Get
-                Return Items.Find(Function(S) S.Name = Name)
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Items.GetEnumerator()
-        End Function
     End Class
 
     Public Class Worksheet
@@ -175,24 +173,13 @@ Namespace Microsoft.Office.Interop.Excel
     End Class
 
     Public Class CustomProperties
-        Implements IEnumerable
+        Inherits ItemList(Of CustomProperty)
 
-        Private ReadOnly Items As New List(Of CustomProperty)
 
         Public Function Add(ByVal Name As String, ByVal Value As Object) As CustomProperty
             Dim Prop As New CustomProperty With {.Name = Name, .Value = Value}
             Items.Add(Prop)
             Return Prop
-        End Function
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return Items.Count
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Items.GetEnumerator()
         End Function
     End Class
 
@@ -206,10 +193,9 @@ Namespace Microsoft.Office.Interop.Excel
     End Class
 
     Public Class Names
-        Implements IEnumerable
+        Inherits ItemList(Of Name)
 
         Private ReadOnly Sheet As Worksheet
-        Private ReadOnly Items As New List(Of Name)
 
         Friend Sub New(ByVal Sheet As Worksheet)
             Me.Sheet = Sheet
@@ -219,16 +205,6 @@ Namespace Microsoft.Office.Interop.Excel
             Dim Item As New Name With {.Name = Sheet.Name & "!" & Name, .RefersTo = RefersTo, .Visible = Visible}
             Items.Add(Item)
             Return Item
-        End Function
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return Items.Count
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Items.GetEnumerator()
         End Function
     End Class
 
@@ -261,10 +237,9 @@ Namespace Microsoft.Office.Interop.Excel
     End Class
 
     Public Class AddIns
-        Implements IEnumerable
+        Inherits ItemList(Of AddIn)
 
         Private ReadOnly App As Application
-        Private ReadOnly Items As New List(Of AddIn)
 
         Friend Sub New(ByVal App As Application)
             Me.App = App
@@ -274,10 +249,6 @@ Namespace Microsoft.Office.Interop.Excel
             Dim Item As New AddIn(App, Filename)
             Items.Add(Item)
             Return Item
-        End Function
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Items.GetEnumerator()
         End Function
     End Class
 
