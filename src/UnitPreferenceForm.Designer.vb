@@ -48,20 +48,20 @@ Partial Class UnitPreferenceForm
         '
         'TXT_AtmPressure
         '
-        Me.TXT_AtmPressure.Location = New System.Drawing.Point(140, 352)
+        Me.TXT_AtmPressure.Location = New System.Drawing.Point(184, 352)
         Me.TXT_AtmPressure.Size = New System.Drawing.Size(80, 20)
         Me.TXT_AtmPressure.Name = "TXT_AtmPressure"
         '
         'CBO_AtmPressureUnits
         '
         Me.CBO_AtmPressureUnits.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.CBO_AtmPressureUnits.Location = New System.Drawing.Point(226, 352)
-        Me.CBO_AtmPressureUnits.Size = New System.Drawing.Size(100, 21)
+        Me.CBO_AtmPressureUnits.Location = New System.Drawing.Point(270, 352)
+        Me.CBO_AtmPressureUnits.Size = New System.Drawing.Size(116, 21)
         Me.CBO_AtmPressureUnits.Name = "CBO_AtmPressureUnits"
         '
         'BTN_OK
         '
-        Me.BTN_OK.Location = New System.Drawing.Point(170, 390)
+        Me.BTN_OK.Location = New System.Drawing.Point(230, 390)
         Me.BTN_OK.Size = New System.Drawing.Size(75, 23)
         Me.BTN_OK.Text = "&OK"
         Me.BTN_OK.Name = "BTN_OK"
@@ -69,7 +69,7 @@ Partial Class UnitPreferenceForm
         'BTN_Cancel
         '
         Me.BTN_Cancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
-        Me.BTN_Cancel.Location = New System.Drawing.Point(251, 390)
+        Me.BTN_Cancel.Location = New System.Drawing.Point(311, 390)
         Me.BTN_Cancel.Size = New System.Drawing.Size(75, 23)
         Me.BTN_Cancel.Text = "&Cancel"
         Me.BTN_Cancel.Name = "BTN_Cancel"
@@ -77,7 +77,7 @@ Partial Class UnitPreferenceForm
         'UnitPreferenceForm
         '
         Me.CancelButton = Me.BTN_Cancel
-        Me.ClientSize = New System.Drawing.Size(340, 425)
+        Me.ClientSize = New System.Drawing.Size(400, 425)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.MaximizeBox = False
         Me.MinimizeBox = False
