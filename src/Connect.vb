@@ -1,6 +1,3 @@
-Imports Microsoft.Office.Core
-Imports Excel = Microsoft.Office.Interop.Excel
-
 ''' <summary>
 ''' The COM add-in Excel loads at start, and its ribbon. It hands Excel the shared object the
 ''' worksheet functions read (COMAddIn.Object), and loads each activated sheet's fluids and unit
@@ -11,7 +8,7 @@ Imports Excel = Microsoft.Office.Interop.Excel
 Public Class Connect
     Implements ISharedObject, IRibbonExtensibility
 
-    Private WithEvents App As Excel.Application
+    Private WithEvents App As Microsoft.Office.Interop.Excel.Application
     Private RibbonUI As IRibbonUI
     Private MenuItemsEnabled As Boolean
 
@@ -35,7 +32,7 @@ Public Class Connect
         InitializedAddIn = InitializeAddIn()
     End Sub
 
-    Private Sub App_WorkbookOpen(ByVal Wb As Excel.Workbook) Handles App.WorkbookOpen
+    Private Sub App_WorkbookOpen(ByVal Wb As Microsoft.Office.Interop.Excel.Workbook) Handles App.WorkbookOpen
         LoadDataFromOldVersion(Wb)
     End Sub
 

@@ -1,5 +1,3 @@
-Imports Excel = Microsoft.Office.Interop.Excel
-
 Public Class DialogTests
 
     Private Shared Sub PressEnter(ByVal Box As TextBox)

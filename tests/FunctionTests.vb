@@ -1,5 +1,3 @@
-Imports CodeBase.CPExcelFunctions
-
 ''' <summary>
 ''' The worksheet functions as Excel calls them, behind the licence, with the fluids the Select
 ''' Fluids dialog leaves in ExcelFluids.

@@ -1,6 +1,3 @@
-Imports System.Threading
-Imports Excel = Microsoft.Office.Interop.Excel
-
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>

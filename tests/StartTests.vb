@@ -1,6 +1,3 @@
-Imports Microsoft.Office.Core
-Imports Excel = Microsoft.Office.Interop.Excel
-
 Public Class StartTests
 
     <Fact>

@@ -1,5 +1,3 @@
-Imports Excel = Microsoft.Office.Interop.Excel
-
 ''' <summary>
 ''' Unit conversions, what a worksheet keeps, and the small rules the jobs rest on.
 ''' </summary>

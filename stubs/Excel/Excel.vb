@@ -2,7 +2,6 @@
 ' registry serves here. It keeps workbooks, worksheets, custom properties, names and cell values for
 ' real, raises the events the add-in hooks, installs add-ins and loads COM add-ins (Office.vb). It draws
 ' nothing and evaluates no formulas; Help only records and prints what it was asked to open.
-Imports Microsoft.Office.Core
 
 Namespace Microsoft.Office.Interop.Excel
 

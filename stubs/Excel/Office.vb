@@ -1,7 +1,6 @@
 ' Stand-in for Office's shared types (Microsoft.Office.Core), which no registry serves here: the COM
 ' add-ins Excel has loaded, and the ribbon interfaces. RibbonHost plays Excel's part of the ribbon: it
 ' reads the add-in's XML, asks its getEnabled callbacks and calls its onAction callbacks by name.
-Imports System.Xml
 
 Namespace Microsoft.Office.Core
 
