@@ -209,13 +209,11 @@ Namespace Microsoft.Office.Interop.Excel
 
     Public Class AddIn
         Public ReadOnly Name As String
-        Public ReadOnly FullName As String
         Private ReadOnly App As Application
         Private IsInstalled As Boolean
 
         Friend Sub New(ByVal App As Application, ByVal FullName As String)
             Me.App = App
-            Me.FullName = FullName
             Name = FullName.Substring(FullName.LastIndexOfAny(New Char() {"\"c, "/"c}) + 1)
         End Sub
 

@@ -23,10 +23,9 @@ Namespace Microsoft.Office.Core
     End Class
 
     Public Class COMAddIns
-        Implements IEnumerable
+        Inherits Microsoft.Office.Interop.Excel.ItemList(Of COMAddIn)
 
         Private ReadOnly Host As Object
-        Private ReadOnly Items As New List(Of COMAddIn)
 
         Public Sub New(ByVal Application As Object)
             Host = Application
@@ -48,10 +47,6 @@ Namespace Microsoft.Office.Core
                 Host.Ribbon = New RibbonHost(Instance)
             End If
             Return AddIn
-        End Function
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Items.GetEnumerator()
         End Function
     End Class
 
