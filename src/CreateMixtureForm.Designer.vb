@@ -110,8 +110,8 @@ Partial Class CreateMixtureForm
         '
         'TXT_MixtureName
         '
-        Me.TXT_MixtureName.Location = New System.Drawing.Point(100, 169)
-        Me.TXT_MixtureName.Size = New System.Drawing.Size(180, 20)
+        Me.TXT_MixtureName.Location = New System.Drawing.Point(124, 169)
+        Me.TXT_MixtureName.Size = New System.Drawing.Size(156, 20)
         Me.TXT_MixtureName.Name = "TXT_MixtureName"
         '
         'OPT_Basis_Mass

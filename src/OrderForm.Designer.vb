@@ -30,13 +30,13 @@ Partial Class OrderForm
         '
         Me.LBL_Order.Name = "LBL_Order"
         Me.LBL_Order.Location = New System.Drawing.Point(20, 20)
-        Me.LBL_Order.Size = New System.Drawing.Size(330, 60)
+        Me.LBL_Order.Size = New System.Drawing.Size(330, 100)
         '
         'BTN_OK
         '
         Me.BTN_OK.Name = "BTN_OK"
         Me.BTN_OK.DialogResult = System.Windows.Forms.DialogResult.OK
-        Me.BTN_OK.Location = New System.Drawing.Point(275, 90)
+        Me.BTN_OK.Location = New System.Drawing.Point(275, 130)
         Me.BTN_OK.Size = New System.Drawing.Size(75, 23)
         Me.BTN_OK.Text = "&OK"
         '
@@ -44,7 +44,7 @@ Partial Class OrderForm
         '
         Me.AcceptButton = Me.BTN_OK
         Me.CancelButton = Me.BTN_OK
-        Me.ClientSize = New System.Drawing.Size(362, 125)
+        Me.ClientSize = New System.Drawing.Size(362, 165)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.MaximizeBox = False
         Me.MinimizeBox = False
