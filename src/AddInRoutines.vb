@@ -528,8 +528,7 @@ Module AddInRoutines
     ''' Format is
     ''' "UnitSystem;unit0,unit1,...;AtmosphericPressure,AtmosphericPressureUnits,PAtmPSIA", for
     ''' example "2;psia,F;14.7,psia,14.7". Empty slots are written as empty fields so positions are
-    ''' kept. Numbers use the current culture, so the string reads back only under the same culture
-    ''' settings.
+    ''' kept. Numbers use the invariant culture, so a decimal comma never splits a field.
     ''' </summary>
     Friend Function ConvertUnitPrefsToString() As String
 
@@ -555,9 +554,9 @@ Module AddInRoutines
             ' Assumes at least one unit slot was appended. With an empty PreferredUnits array this
             ' overwrites the separator after UnitSystem instead.
             str(str.Length - 1) = ";"c 'Replace the final comma with a semicolon
-            str.Append(ParameterData.AtmosphericPressure.ToString)
+            str.Append(ParameterData.AtmosphericPressure.ToString(Globalization.CultureInfo.InvariantCulture))
             str.Append("," + ParameterData.AtmosphericPressureUnits)
-            str.Append("," + ParameterData.PAtmPSIA.ToString)
+            str.Append("," + ParameterData.PAtmPSIA.ToString(Globalization.CultureInfo.InvariantCulture))
 
         Catch ex As Exception
 
@@ -596,9 +595,9 @@ Module AddInRoutines
             Next i
 
             StrArray = TotalStr(2).Split(","c)
-            ParameterData.AtmosphericPressure = Double.Parse(StrArray(0))
+            ParameterData.AtmosphericPressure = Double.Parse(StrArray(0), Globalization.CultureInfo.InvariantCulture)
             ParameterData.AtmosphericPressureUnits = StrArray(1)
-            ParameterData.PAtmPSIA = Double.Parse(StrArray(2))
+            ParameterData.PAtmPSIA = Double.Parse(StrArray(2), Globalization.CultureInfo.InvariantCulture)
 
         Catch ex As Exception
 
@@ -893,7 +892,7 @@ Module AddInRoutines
             TextStr3 = TextStr3.Substring(22)
             StrArray = TextStr3.Split(","c)
 
-            ParameterData.AtmosphericPressure = Double.Parse(StrArray(0))
+            ParameterData.AtmosphericPressure = Double.Parse(StrArray(0), Globalization.CultureInfo.InvariantCulture)
             ' The old format has no PAtmPSIA, so the current value is carried into every sheet.
             ParameterData.AtmosphericPressureUnits = StrArray(1)
 
@@ -1550,7 +1549,7 @@ Module AddInRoutines
                 Var2Calc(CSng(Sens(2)))
                 result(2) = AFTGetPropertyResults(KnownStateType, N, True)
                 rho = result(2)
-            Loop While Count <= MaxCount AndAlso (Not (Math.Abs((KnownValue - rho) / KnownValue) < Eps) OrElse Not (Math.Abs((tempan - ans) / tempan) < Eps))
+            Loop While Count <= MaxCount AndAlso (Not (KnownValue = 0 OrElse Math.Abs((KnownValue - rho) / KnownValue) < Eps) OrElse Not (Math.Abs((tempan - ans) / tempan) < Eps))
             If Count >= MaxCount Then
                 If EXE_Mode Then
                     ErrorFlag = True
@@ -2073,7 +2072,7 @@ SearchLevel:
                 result(2) = AFTGetPropertyResults(KnownStateType, Quality1, False)
                 rho = result(2)
 
-            Loop While Count <= MaxCount AndAlso (Not (Math.Abs((KnownValue - rho) / KnownValue) < Eps) OrElse Not (Math.Abs((tempan - ans) / tempan) < Eps))
+            Loop While Count <= MaxCount AndAlso (Not (KnownValue = 0 OrElse Math.Abs((KnownValue - rho) / KnownValue) < Eps) OrElse Not (Math.Abs((tempan - ans) / tempan) < Eps))
             If Count >= MaxCount Then
                 ErrorFlag = -1
                 Exit Sub
@@ -2331,7 +2330,7 @@ SearchLevel:
                 result(2) = AFTGetPropertyResults(KnownStateType, Quality1, False)
                 rho = result(2)
 
-            Loop While Count <= MaxCount AndAlso (Not (Math.Abs((KnownValue - rho) / KnownValue) < Eps) OrElse Not (Math.Abs((tempan - ans) / tempan) < Eps))
+            Loop While Count <= MaxCount AndAlso (Not (KnownValue = 0 OrElse Math.Abs((KnownValue - rho) / KnownValue) < Eps) OrElse Not (Math.Abs((tempan - ans) / tempan) < Eps))
             If Count >= MaxCount Then
                 If EXE_Mode Then
                     ErrorFlag = -1
@@ -2488,7 +2487,7 @@ SearchLevel:
                 Var1Calc(CSng(soln(2)), 0.0F, -1)
                 result(2) = AFTGetPropertyResults(KnownStateType, IndexState, False)
                 rho = result(2)
-            Loop While Count <= MaxCount AndAlso (Not (Math.Abs((KnownValue - rho) / KnownValue) < Eps) OrElse Not (Math.Abs((tempan - ans) / tempan) < Eps))
+            Loop While Count <= MaxCount AndAlso (Not (KnownValue = 0 OrElse Math.Abs((KnownValue - rho) / KnownValue) < Eps) OrElse Not (Math.Abs((tempan - ans) / tempan) < Eps))
             If Count > MaxCount Then
                 If EXE_Mode Then
                     ErrorFlag = -1

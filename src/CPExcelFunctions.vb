@@ -1065,6 +1065,7 @@ Public Module CPExcelFunctions
             Index = 0
         End If
         If Index = -1 Then Index = FindFluidIndex(FluidName)
+        If Index = -1 Then Return "*** Error - Invalid fluid name"
         Return ExcelFluids(Index).FluidNameAlias
     End Function
 
@@ -1190,8 +1191,8 @@ Public Module CPExcelFunctions
 
     ''' <summary>
     ''' Shared precondition check for the mixture component functions. On True, MixtureIndex and
-    ''' ComponentIndex have been looked up, but either can be -1. True means the preconditions
-    ''' passed, not that both names were found. On False, ErrorMessage holds the text to return.
+    ''' ComponentIndex have been looked up and both were found. On False, ErrorMessage holds the
+    ''' text to return.
     ''' </summary>
     Private Function MixtureComponentCheck(ByVal ComponentName As String, ByRef ComponentIndex As Integer, _
                                            ByVal MixtureName As String, ByRef MixtureIndex As Integer, _
@@ -1213,10 +1214,12 @@ Public Module CPExcelFunctions
             If ExcelFluids(0).FluidType = fluidType.ftPureFluid Then : ErrorMessage = CPErr_NotMixture : Return False : End If
             MixtureIndex = 0
         End If
-        ' With more than one fluid, the mixture is looked up by name. An unknown name leaves
-        ' MixtureIndex at -1, and FindMixtureComponentIndex then returns -1 as well.
+        ' With more than one fluid, the mixture is looked up by name, and must be a mixture.
         If MixtureIndex = -1 Then MixtureIndex = FindMixtureIndex(MixtureName)
+        If MixtureIndex = -1 Then : ErrorMessage = "*** Error - Invalid mixture name" : Return False : End If
+        If ExcelFluids(MixtureIndex).FluidType = fluidType.ftPureFluid Then : ErrorMessage = CPErr_NotMixture : Return False : End If
         ComponentIndex = FindMixtureComponentIndex(ComponentName, MixtureIndex)
+        If ComponentIndex = -1 Then : ErrorMessage = "*** Error - Invalid component name" : Return False : End If
         Return True
     End Function
 
@@ -1374,13 +1377,11 @@ Public Module CPExcelFunctions
             ' on its main thread. The module-wide state used throughout this calculation
             ' depends on that.
             WorkingFluidObj = Fluid
-            ' Each type argument is parsed in place. On failure the parsed argument itself is
-            ' returned as the cell value, and for text input it has already been overwritten
-            ' by the conversion result. All three types are parsed before any native call is
-            ' made.
-            If Not ParsePropertyType(Property1Type) Then Return Property1Type
-            If Not ParsePropertyType(Property2Type) Then Return Property2Type
-            If Not ParsePropertyType(TargetPropertyType) Then Return TargetPropertyType
+            ' Each type argument is parsed in place. On failure the cell gets the invalid
+            ' property type text. All three types are parsed before any native call is made.
+            If Not ParsePropertyType(Property1Type) Then Return "*** Error - Invalid Input Property Type"
+            If Not ParsePropertyType(Property2Type) Then Return "*** Error - Invalid Input Property Type"
+            If Not ParsePropertyType(TargetPropertyType) Then Return "*** Error - Invalid Input Property Type"
 
             ' March 2013 - Add .Lib support for special property calculations
             Dim NeedsLDBSpecialCalc As Boolean = AddInRoutines.IsLDBFluid(WorkingFluidObj)
@@ -1799,8 +1800,9 @@ Public Module CPExcelFunctions
         ' Builds the displayed version from AppVersion. The character at index 3 and the
         ' character at index 4 become the first two parts, and everything from index 5 on
         ' becomes the third. With exactly six characters, such as "xxx123", this gives
-        ' "1.2.3". With exactly five, the third part is empty. This function does not call
-        ' CopyGlobals, so it reads AppVersion as left by an earlier call into this module.
+        ' "1.2.3". With exactly five, the third part is empty. It calls CopyGlobals first, so
+        ' AppVersion is there even when no other function has run yet.
+        CopyGlobals()
         Return CStr(AppVersion(3)) & "." & CStr(AppVersion(4)) & "." & AppVersion.Substring(5)
     End Function
 

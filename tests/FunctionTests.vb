@@ -104,10 +104,14 @@ Public Class FunctionTests
                        Assert.Equal("*** Error - Index out of bounds", CPFluid(4))
                        Assert.Equal("H2O", CPFluidAlias("Water"))
                        Assert.Equal("*** Error - No fluid specified", CPFluidAlias(""))
+                       Assert.Equal("*** Error - Invalid fluid name", CPFluidAlias("Steam"))
                        Assert.Equal("Nitrogen", CPMixtureComponent("Nitrogen", "Air Like"))
                        Assert.Equal("Nitrogen", CPMixtureComponentAlias("Nitrogen", "Air Like"))
                        Assert.Equal(0.25F, CPMixtureComponentFraction("Methane", "Air Like"))
                        Assert.Equal("*** Error - No mixture specified", CPMixtureComponent("Nitrogen"))
+                       Assert.Equal("*** Error - Invalid mixture name", CPMixtureComponent("Nitrogen", "Air"))
+                       Assert.Equal("*** Error - Not a mixture", CPMixtureComponentAlias("Nitrogen", "Water"))
+                       Assert.Equal("*** Error - Invalid component name", CPMixtureComponentFraction("Oxygen", "Air Like"))
                        Assert.Equal("Mass Fraction", CPMixtureBasis())
                        Assert.Equal("1.0.0", CPVersion())
                        ExcelFluids = {PureFluid("Water", 1)}
@@ -151,6 +155,7 @@ Public Class FunctionTests
                     ExcelFluids = {PureFluid("Water", 1), PureFluid("Nitrogen", 2)}
                     Assert.Equal("*** Error - No fluid specified", CPDensity(14.7, 70, "P", "T"))
                     Assert.Equal("*** Error - Invalid fluid name", CPDensity(14.7, 70, "P", "T", "Steam"))
+                    Assert.Equal("*** Error - Invalid Input Property Type", CPDensity(14.7, 70, "P", "Q", "Water"))
                     Assert.Equal("*** Error - Quality must be between 0 and 100", CPDensity(14.7, 101, "P", "X", "Water"))
                     Assert.StartsWith("*** Error - Temperature outside the fluid's range", CStr(CPDensity(14.7, -100, "P", "T", "Water")))
                     Assert.StartsWith("*** Error - No saturation above", CStr(CPDensity(4000, 0, "P", "SATL", "Water")))

@@ -31,13 +31,21 @@ Public Class StorageTests
                     Dim App = StartExcel()
                     Dim Sheet As Excel.Worksheet = App.ActiveWorkbook.ActiveSheet
                     ParameterData.PreferredUnits(unitCategory.UPressure) = "kPa"
-                    ParameterData.AtmosphericPressure = 1
+                    ParameterData.AtmosphericPressure = 1.01
                     ParameterData.AtmosphericPressureUnits = "bar"
                     ParameterData.PAtmPSIA = 14.5
-                    SaveUnitPrefsToWorksheet(Sheet)
-                    LoadUnitPrefDefaults()
-                    LoadUnitPrefsFromWorksheet(Sheet)
+                    ' Saved and read where the decimal separator is a comma.
+                    Dim Culture As Globalization.CultureInfo = Thread.CurrentThread.CurrentCulture
+                    Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+                    Try
+                        SaveUnitPrefsToWorksheet(Sheet)
+                        LoadUnitPrefDefaults()
+                        LoadUnitPrefsFromWorksheet(Sheet)
+                    Finally
+                        Thread.CurrentThread.CurrentCulture = Culture
+                    End Try
                     Assert.Equal("kPa", ParameterData.PreferredUnits(unitCategory.UPressure))
+                    Assert.Equal(1.01, ParameterData.AtmosphericPressure)
                     Assert.Equal("bar", ParameterData.AtmosphericPressureUnits)
                     Assert.Equal(14.5, ParameterData.PAtmPSIA)
 
