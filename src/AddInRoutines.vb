@@ -6,14 +6,14 @@ Module AddInRoutines
     Friend Const AddInHelpFile As String = "CPViewAdd.chm"
 
     ''' <summary>
-    ''' Only phase values above the flag from GetSpecialOutputFlags(0, True) are given a name, and
-    ''' everything else reads "N/A". Fractions strictly between 0.000001 and 0.99999 are qualities
+    ''' Only phase values above the notApplicable flag are given a name, and everything else reads
+    ''' "N/A". Fractions strictly between 0.000001 and 0.99999 are qualities
     ''' and read "Saturated". Other values round to the nearest code after adding 0.1, so 2.95 gives
     ''' 3 ("Liquid") and -3.0 gives -3. Codes with no Case read "N/A".
     ''' </summary>
     Friend Function GetTextOnlyOutput(ByVal PropertyValue As Double, ByVal PropertyType As propertyEnum) As String
 
-        If PropertyValue > GetSpecialOutputFlags(0, True) AndAlso PropertyType = propertyEnum.propertyPhase Then
+        If PropertyValue > GetSpecialOutputFlags(OutputFlagCodeType.notApplicable, True) AndAlso PropertyType = propertyEnum.propertyPhase Then
             If PropertyValue > 0.000001 And PropertyValue < 0.99999 Then
                 Return "Saturated"
             End If
@@ -55,7 +55,7 @@ Module AddInRoutines
             On Error Resume Next
         End If
 
-        Dim SpecialFlag As Double = GetSpecialOutputFlags(3, True)
+        Dim SpecialFlag As Double = GetSpecialOutputFlags(OutputFlagCodeType.blankOutput, True)
 
         If OutputValue > SpecialFlag Then
             GetSpecialOutputText = "N/A"
@@ -140,8 +140,8 @@ Module AddInRoutines
         MainForm = New SelectFluidsForm()
 
         ' Only 1 (mass fraction) and 2 (mole fraction) are valid bases, as in MixString.
-        If MixtureBasis <> 1 AndAlso MixtureBasis <> 2 Then
-            MixtureBasis = 1
+        If MixtureBasis <> mixtureBasisType.basisMassFraction AndAlso MixtureBasis <> mixtureBasisType.basisMoleFraction Then
+            MixtureBasis = mixtureBasisType.basisMassFraction
         End If
 
         ExcelRibbon.EnableMenuItems(True)
@@ -962,9 +962,9 @@ Module AddInRoutines
 
         If includeBasis Then
             Select Case MixtureBasis
-                Case 1
+                Case mixtureBasisType.basisMassFraction
                     Return ("(mixture by mass fraction)")
-                Case 2
+                Case mixtureBasisType.basisMoleFraction
                     Return ("(mixture by mole fraction)")
             End Select
         End If
@@ -1041,7 +1041,7 @@ Module AddInRoutines
 
             ' The temperature unit is copied at creation, so a later change to preferences does
             ' not alter existing fluids.
-            .TemperatureUnits = ParameterData.PreferredUnits(7)
+            .TemperatureUnits = ParameterData.PreferredUnits(unitCategory.UTemperature)
 
         End With
 
@@ -1222,7 +1222,7 @@ Module AddInRoutines
 
             Select Case Fluid.FluidType
 
-                Case 2
+                Case fluidType.ftPureFluid
                     If String.IsNullOrWhiteSpace(Fluid.FluidNameAlias) OrElse _
                        Fluid.FluidNameAlias = Fluid.FluidName Then
                         ExcelNode = MainForm.TVW_ProjectFluids.Nodes.Add(CStr(Fluid.CPFluidIR), Fluid.FluidName)
@@ -1232,7 +1232,7 @@ Module AddInRoutines
                         ExcelNode = MainForm.TVW_ProjectFluids.Nodes.Add(CStr(Fluid.CPFluidIR), Fluid.FluidNameAlias & " (" & Fluid.FluidName & ")")
                     End If
 
-                Case 3
+                Case fluidType.ftMixture
                     ExcelNode = MainForm.TVW_ProjectFluids.Nodes.Add(Fluid.FluidName)
 
                     For i = 0 To Fluid.CPNumFluidsInMixture - 1
@@ -1301,7 +1301,7 @@ Module AddInRoutines
         'containing a database for quickly returning saturated fluid properties as a function
         'of temperature.
 
-        If Fluid.FluidType = 3 Then
+        If Fluid.FluidType = fluidType.ftMixture Then
             Return (False)
         End If
 
@@ -1445,7 +1445,7 @@ Module AddInRoutines
 
     ''' <summary>
     ''' Solves for the LDB fluid state whose property KnownStateType equals KnownValue. It brackets
-    ''' the answer downward in PDel steps from the value read with 31, then refines by interpolation
+    ''' the answer downward in PDel steps from the critical temperature, then refines by interpolation
     ''' between the bracket ends. ErrorFlag is Boolean here, so an Integer passed by the caller
     ''' receives -1 for True when VB copies it back.
     ''' </summary>
@@ -1479,7 +1479,7 @@ Module AddInRoutines
 
         N = 3
 
-        Check = AFTGetPropertyResults(31, N, True)
+        Check = AFTGetPropertyResults(propertyEnum.propertyCriticalTemperature, N, True)
         Sens(3) = Check - 1.0#
         Var2Calc(CSng(Sens(3)))
         result(3) = AFTGetPropertyResults(KnownStateType, N, True)
@@ -1832,7 +1832,7 @@ Module AddInRoutines
             ' For an LDB fluid none of this is evaluated, so TempSat stays 0 and the reads below
             ' return whatever state was last calculated.
             Var1Calc(CSng(PKnown), 0.0F, -1)
-            TempSat = AFTGetPropertyResults(2, 0, False)
+            TempSat = AFTGetPropertyResults(propertyEnum.propertyTemperature, 0, False)
 
         End If
 
@@ -1865,9 +1865,9 @@ Module AddInRoutines
             soln(1) = 0.9 * TempSat
         End If
         Var1Calc(CSng(PKnown), CSng(soln(1)), 0)
-        ' The value read with 11 is used as the state index for the next read of the property at
+        ' The quality is used as the state index for the next read of the property at
         ' this trial point.
-        Dim Quality1 As Integer = CInt(AFTGetPropertyResults(11, 0, False))
+        Dim Quality1 As Integer = CInt(AFTGetPropertyResults(propertyEnum.propertyQuality, 0, False))
 
         result(1) = AFTGetPropertyResults(KnownStateType, Quality1, False)
 
@@ -1906,15 +1906,15 @@ Module AddInRoutines
             soln(2) = Avg_S(soln(1), soln(3))
 
             Var1Calc(CSng(PKnown), CSng(soln(1)), 0)
-            Quality1 = CInt(AFTGetPropertyResults(11, 0, False))
+            Quality1 = CInt(AFTGetPropertyResults(propertyEnum.propertyQuality, 0, False))
             result(1) = AFTGetPropertyResults(KnownStateType, Quality1, False)
 
             Var1Calc(CSng(PKnown), CSng(soln(2)), 0)
-            Quality1 = CInt(AFTGetPropertyResults(11, 0, False))
+            Quality1 = CInt(AFTGetPropertyResults(propertyEnum.propertyQuality, 0, False))
             result(2) = AFTGetPropertyResults(KnownStateType, Quality1, False)
 
             Var1Calc(CSng(PKnown), CSng(soln(3)), 0)
-            Quality1 = CInt(AFTGetPropertyResults(11, 0, False))
+            Quality1 = CInt(AFTGetPropertyResults(propertyEnum.propertyQuality, 0, False))
             result(3) = AFTGetPropertyResults(KnownStateType, Quality1, False)
 
             ' Walks upward in PDel steps, keeping the last two points as the bracket, until
@@ -1926,7 +1926,7 @@ Module AddInRoutines
                 soln(3) = soln(3) + PDel
 
                 Var1Calc(CSng(PKnown), CSng(soln(3)), 0)
-                Quality1 = CInt(AFTGetPropertyResults(11, 0, False))
+                Quality1 = CInt(AFTGetPropertyResults(propertyEnum.propertyQuality, 0, False))
                 result(3) = AFTGetPropertyResults(KnownStateType, Quality1, False)
                 If ErrorFlag > 0 Then
                     If EXE_Mode Then
@@ -1967,11 +1967,11 @@ Module AddInRoutines
             End If
 
             Var1Calc(CSng(PKnown), CSng(soln(1)), 0)
-            Quality1 = CInt(AFTGetPropertyResults(11, 0, False))
+            Quality1 = CInt(AFTGetPropertyResults(propertyEnum.propertyQuality, 0, False))
             result(1) = AFTGetPropertyResults(KnownStateType, Quality1, False)
 
             Var1Calc(CSng(PKnown), CSng(soln(3)), 0)
-            Quality1 = CInt(AFTGetPropertyResults(11, 0, False))
+            Quality1 = CInt(AFTGetPropertyResults(propertyEnum.propertyQuality, 0, False))
             result(3) = AFTGetPropertyResults(KnownStateType, Quality1, False)
 
             ' If the first point below saturation is already past KnownValue, the answer lies
@@ -2016,7 +2016,7 @@ Module AddInRoutines
                     soln(1) = 0.0001
                 End If
                 Var1Calc(CSng(PKnown), CSng(soln(1)), 0)
-                Quality1 = CInt(AFTGetPropertyResults(11, 0, False))
+                Quality1 = CInt(AFTGetPropertyResults(propertyEnum.propertyQuality, 0, False))
                 result(1) = AFTGetPropertyResults(KnownStateType, Quality1, False)
 
                 If soln(3) = soln(1) Then
@@ -2044,7 +2044,7 @@ SearchLevel:
 
         soln(2) = Avg_S(soln(1), soln(3))
         Var1Calc(CSng(PKnown), CSng(soln(2)), 0)
-        Quality1 = CInt(AFTGetPropertyResults(11, 0, False))
+        Quality1 = CInt(AFTGetPropertyResults(propertyEnum.propertyQuality, 0, False))
         result(2) = AFTGetPropertyResults(KnownStateType, Quality1, False)
 
         tempan = soln(2)
@@ -2068,7 +2068,7 @@ SearchLevel:
                 soln(2) = Avg_S(soln(1), soln(3))
                 tempan = soln(2)
                 Var1Calc(CSng(PKnown), CSng(soln(2)), 0)
-                Quality1 = CInt(AFTGetPropertyResults(11, 0, False))
+                Quality1 = CInt(AFTGetPropertyResults(propertyEnum.propertyQuality, 0, False))
                 result(2) = AFTGetPropertyResults(KnownStateType, Quality1, False)
                 rho = result(2)
 
@@ -2138,7 +2138,7 @@ SearchLevel:
             ' Evaluates the saturation state at TKnown. The first read gives the saturation
             ' pressure that the pressure search starts from.
             Var1Calc(0.0F, CSng(TKnown), -1)
-            TempSatPres = AFTGetPropertyResults(1, 0, False)
+            TempSatPres = AFTGetPropertyResults(propertyEnum.propertyPressure, 0, False)
 
         End If
 
@@ -2164,7 +2164,7 @@ SearchLevel:
         End If
 
         Var1Calc(CSng(soln(1)), CSng(TKnown), 0)
-        Dim Quality1 As Integer = CInt(AFTGetPropertyResults(11, 0, False))
+        Dim Quality1 As Integer = CInt(AFTGetPropertyResults(propertyEnum.propertyQuality, 0, False))
         result(1) = AFTGetPropertyResults(KnownStateType, Quality1, False)
 
         If KnownValue > PropSat2 AndAlso PropSat2 > PropSat1 Then
@@ -2196,15 +2196,15 @@ SearchLevel:
             soln(2) = Avg_S(soln(1), soln(3))
 
             Var1Calc(CSng(soln(1)), CSng(TKnown), 0)
-            Quality1 = CInt(AFTGetPropertyResults(11, 0, False))
+            Quality1 = CInt(AFTGetPropertyResults(propertyEnum.propertyQuality, 0, False))
             result(1) = AFTGetPropertyResults(KnownStateType, Quality1, False)
 
             Var1Calc(CSng(soln(2)), CSng(TKnown), 0)
-            Quality1 = CInt(AFTGetPropertyResults(11, 0, False))
+            Quality1 = CInt(AFTGetPropertyResults(propertyEnum.propertyQuality, 0, False))
             result(2) = AFTGetPropertyResults(KnownStateType, Quality1, False)
 
             Var1Calc(CSng(soln(3)), CSng(TKnown), 0)
-            Quality1 = CInt(AFTGetPropertyResults(11, 0, False))
+            Quality1 = CInt(AFTGetPropertyResults(propertyEnum.propertyQuality, 0, False))
             result(3) = AFTGetPropertyResults(KnownStateType, Quality1, False)
 
             Do While Count <= MaxCount AndAlso Not (KnownValue < result(3) AndAlso downhill = True) AndAlso Not (KnownValue > result(3) AndAlso downhill = False)
@@ -2213,7 +2213,7 @@ SearchLevel:
                 soln(1) = soln(3)
                 soln(3) = soln(3) + PDel
                 Var1Calc(CSng(soln(3)), CSng(TKnown), 0)
-                Quality1 = CInt(AFTGetPropertyResults(11, 0, False))
+                Quality1 = CInt(AFTGetPropertyResults(propertyEnum.propertyQuality, 0, False))
                 result(3) = AFTGetPropertyResults(KnownStateType, Quality1, False)
                 If ErrorFlag > 0 Then
                     If EXE_Mode Then
@@ -2249,11 +2249,11 @@ SearchLevel:
                 soln(1) = 0.01
             End If
             Var1Calc(CSng(soln(1)), CSng(TKnown), 0)
-            Quality1 = CInt(AFTGetPropertyResults(11, 0, False))
+            Quality1 = CInt(AFTGetPropertyResults(propertyEnum.propertyQuality, 0, False))
             result(1) = AFTGetPropertyResults(KnownStateType, Quality1, False)
 
             Var1Calc(CSng(soln(3)), CSng(TKnown), 0)
-            Quality1 = CInt(AFTGetPropertyResults(11, 0, False))
+            Quality1 = CInt(AFTGetPropertyResults(propertyEnum.propertyQuality, 0, False))
             result(3) = AFTGetPropertyResults(KnownStateType, Quality1, False)
 
             If (KnownValue > result(3) AndAlso downhill = True) OrElse (KnownValue < result(3) AndAlso downhill = False) Then
@@ -2280,7 +2280,7 @@ SearchLevel:
                     soln(1) = 0.0001
                 End If
                 Var1Calc(CSng(soln(1)), CSng(TKnown), 0)
-                Quality1 = CInt(AFTGetPropertyResults(11, 0, False))
+                Quality1 = CInt(AFTGetPropertyResults(propertyEnum.propertyQuality, 0, False))
 
                 result(1) = AFTGetPropertyResults(KnownStateType, Quality1, False)
                 If soln(3) = soln(1) Then
@@ -2307,7 +2307,7 @@ SearchLevel:
         End If
         soln(2) = Avg_S(soln(1), soln(3))
         Var1Calc(CSng(soln(2)), CSng(TKnown), 0)
-        Quality1 = CInt(AFTGetPropertyResults(11, 0, False))
+        Quality1 = CInt(AFTGetPropertyResults(propertyEnum.propertyQuality, 0, False))
         result(2) = AFTGetPropertyResults(KnownStateType, Quality1, False)
 
         tempan = soln(2)
@@ -2326,7 +2326,7 @@ SearchLevel:
                 soln(2) = Avg_S(soln(1), soln(3))
                 tempan = soln(2)
                 Var1Calc(CSng(soln(2)), CSng(TKnown), 0)
-                Quality1 = CInt(AFTGetPropertyResults(11, 0, False))
+                Quality1 = CInt(AFTGetPropertyResults(propertyEnum.propertyQuality, 0, False))
                 result(2) = AFTGetPropertyResults(KnownStateType, Quality1, False)
                 rho = result(2)
 
@@ -2391,7 +2391,7 @@ SearchLevel:
 
         Else
 
-            PKnown = AFTGetPropertyResults(30, 0, False)
+            PKnown = AFTGetPropertyResults(propertyEnum.propertyCriticalPressure, 0, False)
 
             Var1Calc(CSng(PKnown), 0.0F, -1)
             'Using temperature of saturation rather than pressure,
@@ -2515,11 +2515,11 @@ SearchLevel:
 
         outUnits = ""
 
-        ' UnitType 30 reads slot 7 of PreferredUnits, the same slot SetupWorkingFluid copies into
+        ' UnitType 30 reads the temperature unit, the same one SetupWorkingFluid copies into
         ' TemperatureUnits. Properties without units convert with an empty unit string.
         If PropOutputParams(PropertyType).UsesUnits Then
             If PropOutputParams(PropertyType).UnitType = 30 Then
-                outUnits = ParameterData.PreferredUnits(7)
+                outUnits = ParameterData.PreferredUnits(unitCategory.UTemperature)
             Else
                 outUnits = ParameterData.PreferredUnits(PropOutputParams(PropertyType).UnitType)
             End If
@@ -2664,7 +2664,7 @@ SearchLevel:
             status = GetCustomProperty(sheet, "Mixture Basis", MixtureBasis)
             If status = False Then
                 'This is not a fatal error, but we will use a default in case of failure.
-                MixtureBasis = 1
+                MixtureBasis = mixtureBasisType.basisMassFraction
             End If
 
         Catch ex As Exception
@@ -2760,11 +2760,11 @@ SearchLevel:
         output.CPMixtureNumber = Integer.Parse(FluidStr(1))
         NumCols = Integer.Parse(FluidStr(2))
         If NumCols = 1 Then
-            output.FluidType = 2
+            output.FluidType = fluidType.ftPureFluid
             output.FluidNameAlias = FluidStr(4)
             output.CPFluidIR = Integer.Parse(FluidStr(5))
         Else
-            output.FluidType = 3
+            output.FluidType = fluidType.ftMixture
 
             For pureFluidIndex = 0 To NumCols - 1
                 startCol = pureFluidIndex * 4

@@ -1476,7 +1476,7 @@ Public Module CPExcelFunctions
                 ' still saw SaturatedProp derived from the original second type. From here on
                 ' an LDB calculation is described by property 1 alone. The second phase pass
                 ' below then sees -1 in slot 2.
-                Property2Type = -1
+                Property2Type = propertyEnum.propertyUndefined
             End If
 
             ' Get the phase if the properties have been calculated.

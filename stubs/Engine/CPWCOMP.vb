@@ -657,7 +657,7 @@ Public Module CPWCOMP
 
     Private ReadOnly Property NotApplicable As Double
         Get
-            Return Common.GetSpecialOutputFlags(0, False)
+            Return Common.GetSpecialOutputFlags(OutputFlagCodeType.notApplicable, False)
         End Get
     End Property
 
