@@ -869,7 +869,7 @@ Module AddInRoutines
             If String.IsNullOrWhiteSpace(xlrange.Value) Then
                 Exit Sub
             End If
-            TextStr = String.Copy(xlrange.Value)
+            TextStr = xlrange.Value
             TextStr = TextStr.Substring(13)
 
             ParameterData.UnitSystem = Integer.Parse(TextStr)
@@ -878,7 +878,7 @@ Module AddInRoutines
             If String.IsNullOrWhiteSpace(xlrange2.Value) Then
                 Exit Sub
             End If
-            TextStr2 = String.Copy(xlrange2.Value)
+            TextStr2 = xlrange2.Value
             TextStr2 = TextStr2.Substring(17)
             PrefUnits = TextStr2.Split(","c)
             ParameterData.PreferredUnits = PrefUnits
@@ -888,7 +888,7 @@ Module AddInRoutines
                 Exit Sub
             End If
 
-            TextStr3 = String.Copy(xlrange3.Value)
+            TextStr3 = xlrange3.Value
             TextStr3 = TextStr3.Substring(22)
             StrArray = TextStr3.Split(","c)
 
@@ -981,7 +981,6 @@ Module AddInRoutines
     Friend Sub SetupWorkingFluid(ByVal FluidType As Integer)
 
         Dim NumPureFluids As Integer
-        Dim NumFluids As Integer
 
         Dim i As Integer
         Dim MixtureNode As TreeNode
@@ -992,9 +991,6 @@ Module AddInRoutines
         End If
 
         NumPureFluids = 0
-        NumFluids = 0
-
-        NumFluids = NumFluids + 1 'Increment counter to follow new fluid to be added.
 
         If TempExcelFluids Is Nothing Then
             ProjectFluidsNode = MainForm.TVW_ProjectFluids.Nodes(0)
@@ -1027,7 +1023,7 @@ Module AddInRoutines
                     .CPMixture(i).FluidName = RemoveEndParentheticalString(MixtureNode.Text)
                     .CPMixture(i).FluidNameAlias = GetAliasName(TempExcelFluids, .CPMixture(i).FluidName)
 
-                    .CPMixture(i).FluidIR = CInt(SysPropGetIR(MixtureNode.Name))
+                    .CPMixture(i).FluidIR = SysPropGetIR(MixtureNode.Name)
                     .CPMixture(i).MixtureFraction = CSingle(CStr(MixtureNode.Tag), False, False)
                     AddNewAlias(.CPMixture(i).FluidName, .CPMixture(i).FluidNameAlias)
                 Next i
@@ -1035,7 +1031,7 @@ Module AddInRoutines
                 .FluidName = ProjectFluidsNode.Text
                 .FluidNameAlias = GetAliasName(TempExcelFluids, .FluidName)
                 .CPMixtureNumber = 0
-                .CPFluidIR = CInt(SysPropGetIR(ProjectFluidsNode.Name))
+                .CPFluidIR = SysPropGetIR(ProjectFluidsNode.Name)
                 AddNewAlias(ProjectFluidsNode.Text, .FluidNameAlias)
             End If
 
@@ -1375,9 +1371,6 @@ Module AddInRoutines
         'Property1 can be vapor pressure, temperature, or a "LDB_prop" composite value.
 
         Dim ErrorFlag As Integer
-        Dim PropOriginal As Double
-
-        PropOriginal = Property1Value
 
         Select Case Property1Type
 
@@ -1395,17 +1388,17 @@ Module AddInRoutines
                 Property1Value /= 100
 
             Case propertyEnum.propertyDensity
-                Property1Value = PropOriginal * Convert_To_lbm_ft3(Property1Units)
+                Property1Value *= Convert_To_lbm_ft3(Property1Units)
 
             Case propertyEnum.propertySpecificVolume
-                Property1Value = PropOriginal * Convert_To_ft3_lbm(Property1Units)
+                Property1Value *= Convert_To_ft3_lbm(Property1Units)
 
             Case propertyEnum.propertyEnthalpy, _
                  propertyEnum.propertyInternalEnergy
-                Property1Value = PropOriginal * Convert_To_Btu_p_lbm(Property1Units)
+                Property1Value *= Convert_To_Btu_p_lbm(Property1Units)
 
             Case propertyEnum.propertyEntropy
-                Property1Value = PropOriginal * Convert_To_Btu_p_lbm_R(Property1Units)
+                Property1Value *= Convert_To_Btu_p_lbm_R(Property1Units)
 
             Case Else
                 'Do not need any unit conversion.
@@ -1580,11 +1573,6 @@ Module AddInRoutines
         'Property1 can be vapor quality
 
         Dim ErrorFlag As Integer
-        Dim PropOriginal1 As Double
-        Dim PropOriginal2 As Double
-
-        PropOriginal1 = Property1Value
-        PropOriginal2 = Property2Value
 
         Try
             ' Clears any quality left from the previous calculation. Only the saturation and
@@ -1621,17 +1609,17 @@ Module AddInRoutines
                 End If
 
             Case propertyEnum.propertyDensity
-                Property1Value = PropOriginal1 * Convert_To_lbm_ft3(Property1Units)
+                Property1Value *= Convert_To_lbm_ft3(Property1Units)
 
             Case propertyEnum.propertySpecificVolume
-                Property1Value = PropOriginal1 * Convert_To_ft3_lbm(Property1Units)
+                Property1Value *= Convert_To_ft3_lbm(Property1Units)
 
             Case propertyEnum.propertyEnthalpy, _
                  propertyEnum.propertyInternalEnergy
-                Property1Value = PropOriginal1 * Convert_To_Btu_p_lbm(Property1Units)
+                Property1Value *= Convert_To_Btu_p_lbm(Property1Units)
 
             Case propertyEnum.propertyEntropy
-                Property1Value = PropOriginal1 * Convert_To_Btu_p_lbm_R(Property1Units)
+                Property1Value *= Convert_To_Btu_p_lbm_R(Property1Units)
 
             Case Else
                 'Do not need any unit conversion.
@@ -1665,17 +1653,17 @@ Module AddInRoutines
                 End If
 
             Case propertyEnum.propertyDensity
-                Property2Value = PropOriginal2 * Convert_To_lbm_ft3(Property2Units)
+                Property2Value *= Convert_To_lbm_ft3(Property2Units)
 
             Case propertyEnum.propertySpecificVolume
-                Property2Value = PropOriginal2 * Convert_To_ft3_lbm(Property2Units)
+                Property2Value *= Convert_To_ft3_lbm(Property2Units)
 
             Case propertyEnum.propertyEnthalpy, _
                  propertyEnum.propertyInternalEnergy
-                Property2Value = PropOriginal2 * Convert_To_Btu_p_lbm(Property2Units)
+                Property2Value *= Convert_To_Btu_p_lbm(Property2Units)
 
             Case propertyEnum.propertyEntropy
-                Property2Value = PropOriginal2 * Convert_To_Btu_p_lbm_R(Property2Units)
+                Property2Value *= Convert_To_Btu_p_lbm_R(Property2Units)
 
             Case Else
                 'Do not need any unit conversion.
@@ -1997,7 +1985,6 @@ Module AddInRoutines
             '    RESULT1 = Low PropTempResult
             '    RESULT2 = Mid PropTempResult
             '    RESULT3 = High PropTempResult
-            Dim change As Boolean = False
             Do While Count <= MaxCount AndAlso Not (KnownValue > result(1) AndAlso downhill = True) AndAlso Not (KnownValue < result(1) AndAlso downhill = False)
                 Count += 1
                 result(3) = result(1)
@@ -2264,7 +2251,6 @@ SearchLevel:
                 GoTo SearchLevel
             End If
 
-            Dim change As Boolean = False
             Do While Count <= MaxCount AndAlso Not (KnownValue > result(1) AndAlso downhill = True) AndAlso Not (KnownValue < result(1) AndAlso downhill = False)
                 Count += 1
                 result(3) = result(1)
@@ -2509,10 +2495,6 @@ SearchLevel:
 
         Dim outUnits As String
 
-        If PropertyValue < GetSpecialOutputFlags(0, False) Then
-            PropertyValue = PropertyValue
-        End If
-
         outUnits = ""
 
         ' UnitType 30 reads the temperature unit, the same one SetupWorkingFluid copies into
@@ -2721,7 +2703,7 @@ SearchLevel:
                 If String.IsNullOrWhiteSpace(xlrange.Value) Then
                     Exit For
                 End If
-                fluidString = String.Copy(xlrange.Value)
+                fluidString = xlrange.Value
                 fluidArray(i) = ParseOldFluidString(fluidString)
 
             Next i

@@ -63,8 +63,7 @@ Public Class SelectFluidsForm
         ' GetOption gives -1 when no button is checked; otherwise the index plus one becomes
         ' MixtureBasis, e.g. Mole at index 1 gives 2.
         If SelectedIndex = -1 Then
-            Dim MessageText As String = "Please select a fraction basis."
-            MsgBox(MessageText, vbInformation, AFTAppName)
+            MsgBox("Please select a fraction basis.", vbInformation, AFTAppName)
             Exit Sub
         End If
 
