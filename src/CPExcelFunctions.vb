@@ -17,7 +17,7 @@ Public Module CPExcelFunctions
     ''' fetched. It stays Nothing until CopyGlobals finds a matching COM add-in that exposes an
     ''' object, and it is kept for the life of the module after that.
     ''' </summary>
-    Private utils As ISharedObject
+    Private SharedObject As ISharedObject
 
     ''' <summary>
     ''' These names and descriptions feed ExcelFunction and ExcelArgument attributes, which
@@ -707,15 +707,15 @@ Public Module CPExcelFunctions
     ''' <summary>
     ''' Pulls shared state from the add-in's COM object into this module's globals. Every
     ''' function that needs fluids, units or initialization state calls it first. The COM object
-    ''' is located once and kept in utils. Most values are then fetched only while still unset.
-    ''' ParameterData, MixtureBasis, ExcelFluidsObject and DemoType are fetched on every call,
-    ''' so changes made through the add-in reach the worksheet functions at the next call.
+    ''' is located once and kept in SharedObject. Most values are then fetched only while still
+    ''' unset. ParameterData, MixtureBasis, ExcelFluidsObject and DemoType are fetched on every
+    ''' call, so changes made through the add-in reach the worksheet functions at the next call.
     ''' </summary>
     Private Sub CopyGlobals()
         Try
-            If utils Is Nothing Then
+            If SharedObject Is Nothing Then
                 ' ExcelDnaUtil.Application returns Excel's Application object for the running
-                ' instance. This is only needed while utils is still Nothing.
+                ' instance. This is only needed while SharedObject is still Nothing.
                 Dim ExcelApp As Microsoft.Office.Interop.Excel.Application = ExcelDna.Integration.ExcelDnaUtil.Application
                 ' 12/19/2011 - Chempak makes extensive use of the global variables in CPWCOMP
                 ' But, it is in a .lib that cannot be exposed to Excel DNA or accessed from COM
@@ -723,23 +723,23 @@ Public Module CPExcelFunctions
 
                 ' This line will fail if you are not using our own COM class (like if you run this
                 ' code directly within Visual Studio instead of as a separately installed AddIn
-                ' Create a new CPExcelFunctions class, and set the utils variable to your class.
-                Dim aofAddIn As Microsoft.Office.Core.COMAddIn = Nothing
+                ' Create a new CPExcelFunctions class, and set the SharedObject variable to your class.
+                Dim ChempakAddIn As Microsoft.Office.Core.COMAddIn = Nothing
                 ' Loop through the COMAddins to find the Chempak class 
                 ' 12/19/2011 - Implementing Loop this way as iterating through personal.xls causes problems in Excel 2007 (works fine in Excel 2010)
-                For Each test As Microsoft.Office.Core.COMAddIn In ExcelApp.COMAddIns
+                For Each AddIn As Microsoft.Office.Core.COMAddIn In ExcelApp.COMAddIns
                     ' The match is case-insensitive and partial. Any COM add-in whose
                     ' Description contains the literal anywhere qualifies, and the first one
                     ' in Excel's enumeration order wins.
-                    If test.Description.ToUpper().Contains("CHEMPAK") Then
-                        aofAddIn = test
+                    If AddIn.Description.ToUpper().Contains("CHEMPAK") Then
+                        ChempakAddIn = AddIn
                         Exit For
                     End If
                 Next
-                ' No matching COM add-in leaves utils as Nothing, so the whole search runs
-                ' again on the next call. Meanwhile InitializedAddIn is False, and every
+                ' No matching COM add-in leaves SharedObject as Nothing, so the whole search
+                ' runs again on the next call. Meanwhile InitializedAddIn is False, and every
                 ' function returns the uninitialized error text.
-                If aofAddIn Is Nothing Then
+                If ChempakAddIn Is Nothing Then
                     ExcelApp.StatusBar = "Chempak not initialized"
                     InitializedAddIn = False
                     Exit Sub
@@ -748,25 +748,25 @@ Public Module CPExcelFunctions
                 ' COMAddIn.Object is whatever the COM add-in exposes. With Option Strict Off
                 ' it is converted to ISharedObject implicitly. An object that does not
                 ' implement the interface throws, and the Catch at the end reports it.
-                utils = aofAddIn.Object
-                ' In this branch InitializedAddIn is left as it was, and utils stays Nothing,
-                ' so the search repeats on the next call.
-                If utils Is Nothing Then
+                SharedObject = ChempakAddIn.Object
+                ' In this branch InitializedAddIn is left as it was, and SharedObject stays
+                ' Nothing, so the search repeats on the next call.
+                If SharedObject Is Nothing Then
                     ExcelApp.StatusBar = "Chempak not initialized"
                     Exit Sub
                 End If
                 ExcelApp.StatusBar = "Ready"
             End If
             ' AppName is fetched once, the first time it is Nothing.
-            If AppName Is Nothing Then AppName = utils.GetAppName()
+            If AppName Is Nothing Then AppName = SharedObject.GetAppName()
             ' EXE_Mode is asked for again on every call while it is False. Once it becomes
             ' True it is no longer refreshed.
-            If Not EXE_Mode Then EXE_Mode = utils.GetEXEMode()
+            If Not EXE_Mode Then EXE_Mode = SharedObject.GetEXEMode()
             ' Initialization state is asked for only while False. Once True it is not
             ' re-checked. While it is False this exits before AppDir, the parameter data and
             ' the fluid list are fetched, so those keep whatever they held before.
             If Not InitializedAddIn Then
-                InitializedAddIn = utils.GetInitializationState()
+                InitializedAddIn = SharedObject.GetInitializationState()
                 If InitializedAddIn = False Then Exit Sub
             End If
 
@@ -774,18 +774,18 @@ Public Module CPExcelFunctions
             ' CPProp calls CopyGlobals before any CPWCOMP call, so this happens before the
             ' first native calculation.
             If AppDir Is Nothing Then
-                AppDir = utils.GetAppDir()
+                AppDir = SharedObject.GetAppDir()
                 GlobalMod.SetDllDirectory(AppDir)
             End If
-            If AppVersion Is Nothing Then AppVersion = utils.GetAppVersion()
+            If AppVersion Is Nothing Then AppVersion = SharedObject.GetAppVersion()
 
-            If PathObj Is Nothing Then PathObjObject = utils.GetPathObjObject()
+            If PathObj Is Nothing Then PathObjObject = SharedObject.GetPathObjObject()
 
             ' Refreshed on every call, so unit preferences changed in the add-in are seen by
             ' CPParameterUnits at the next recalculation.
-            ParameterData = utils.GetParameterData()
+            ParameterData = SharedObject.GetParameterData()
 
-            MixtureBasis = utils.GetMixtureBasis()
+            MixtureBasis = SharedObject.GetMixtureBasis()
 
             ' The output parameter table is fetched only while slot 0 is empty. It arrives as
             ' one string with entries separated by '|'. Position in that string becomes the
@@ -795,12 +795,12 @@ Public Module CPExcelFunctions
             ' index throws and the Catch below reports it.
             If PropOutputParams(0) Is Nothing Then
                 ' Serialize a string array into a delimited string and pass it back
-                Dim PropOutputParamsStr As String = utils.GetPropOutputParamsStr()
+                Dim PropOutputParamsStr As String = SharedObject.GetPropOutputParamsStr()
                 ' Split on a string with no '|' gives a one-element array, so a single entry
                 ' still fills slot 0.
-                Dim aryPropOuputParamsStr() As String = PropOutputParamsStr.Split(New Char() {"|"c})
-                For i As Integer = 0 To aryPropOuputParamsStr.Length - 1
-                    PropOutputParams(i) = AddInRoutines.ParseCOutputParamString(aryPropOuputParamsStr(i))
+                Dim aryPropOutputParamsStr() As String = PropOutputParamsStr.Split(New Char() {"|"c})
+                For i As Integer = 0 To aryPropOutputParamsStr.Length - 1
+                    PropOutputParams(i) = AddInRoutines.ParseCOutputParamString(aryPropOutputParamsStr(i))
                 Next
             End If
 
@@ -808,11 +808,11 @@ Public Module CPExcelFunctions
             ' So there is no issue passing in object, while ParameterData does not implement a custom interface
             ' In ExcelDna, however, it is much more efficient to pass in the object, so we will do it descrete
             ' MUCH harder in C++ - don't even try
-            ExcelFluidsObject = utils.GetExcelFluidsObject()
+            ExcelFluidsObject = SharedObject.GetExcelFluidsObject()
 
             ' ExcelFluidsObject, just above, and DemoType are refreshed on every call along
             ' with ParameterData and MixtureBasis.
-            DemoType = utils.GetDemoType()
+            DemoType = SharedObject.GetDemoType()
 
         Catch Ex As Exception
             ' Errors are reported and swallowed. Callers carry on with whatever globals were
