@@ -2017,7 +2017,6 @@ Module AddInRoutines
                 End If
             Loop
         End If
-' Labels are scoped to their procedure, so ChempakFromT_Any can reuse the name SearchLevel.
 SearchLevel:
         If Count >= MaxCount Then
             If EXE_Mode Then

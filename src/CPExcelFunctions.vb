@@ -1484,10 +1484,8 @@ Public Module CPExcelFunctions
                 SaturatedProp = True : phase = phaseEnum.phaseSaturatedLiquid
             ElseIf (Property1Type = propertyEnum.propertySaturatedVapor OrElse Property2Type = propertyEnum.propertySaturatedVapor) Then
                 ' This second pass gives saturated vapor the raw phase value 10, while the
-                ' first pass uses phaseSaturatedVapor for the same case. The two passes differ
-                ' here, so they cannot be folded into one block without changing what
-                ' AFTCalcSpecialProps and AFTGetPropertyResults receive. Only this pass's
-                ' phase reaches those calls.
+                ' first pass uses phaseSaturatedVapor for the same case. Only this pass's
+                ' phase reaches AFTCalcSpecialProps and AFTGetPropertyResults.
                 SaturatedProp = True : phase = CType(10, phaseEnum)
             ElseIf (Property1Type = propertyEnum.propertyQuality OrElse Property2Type = propertyEnum.propertyQuality) Then
                 SaturatedProp = True : phase = phaseEnum.phaseSaturated

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Unit conversions, what a worksheet keeps, and the small rules the jobs rest on.
+''' Unit conversions, what a worksheet keeps, and the small rules the add-in's features rest on.
 ''' </summary>
 Public Class StorageTests
 
